@@ -224,9 +224,9 @@ Friend Module Distribution
                 Else
 
                     rxl = New RXLArchiveClass(RF.FullName)
-                    rxl.UseLongMonthNames = CBool(RegistryClass.GetReg(My.Application.Info.ProductName, "Startup", "UseFullMonthnames", "False"))
 
                 End If
+                rxl.UseLongMonthNames = CBool(RegistryClass.GetReg(My.Application.Info.ProductName, "Startup", "UseFullMonthnames", "False"))
                 LastRecord = rxl.LastRecord
                 ' A file with no records ends the whole run with an error rather than skipping to
                 ' the next file.
@@ -405,6 +405,7 @@ Cancel:
     ''' </summary>
     Private Function ConnectToINEWS(ByVal FTPSettings As FTPSettingsClass) As Boolean
         Dim MSG As String
+        If iNEWSFTP Is Nothing Then iNEWSFTP = New FtpClient
         With iNEWSFTP
             If .Connected Then
                 Cursor.Current = Cursors.WaitCursor

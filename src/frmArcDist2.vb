@@ -278,9 +278,9 @@ Public Class frmArcDist2
             Case UploadModeEnum.YearMonth
                 INEWSPath &= "." & Year(Now).ToString & "." & MonthName(Month(Now), Not rxl.UseLongMonthNames).ToUpper
             Case UploadModeEnum.YearMonthDay
-                INEWSPath &= "." & Year(Now).ToString & "." & MonthName(Month(Now), Not rxl.UseLongMonthNames).ToUpper & "." & Day(Now).ToString
+                INEWSPath &= "." & Year(Now).ToString & "." & MonthName(Month(Now), Not rxl.UseLongMonthNames).ToUpper & "." & DateAndTime.Day(Now).ToString
             Case UploadModeEnum.YearMonthDayQueue
-                INEWSPath &= "." & Year(Now).ToString & "." & MonthName(Month(Now), Not rxl.UseLongMonthNames).ToUpper & "." & Day(Now).ToString & "." & "QUEUE"
+                INEWSPath &= "." & Year(Now).ToString & "." & MonthName(Month(Now), Not rxl.UseLongMonthNames).ToUpper & "." & DateAndTime.Day(Now).ToString & "." & "QUEUE"
             ' Nothing is appended here, so the root itself becomes the last node and is drawn as a
             ' queue.
             Case UploadModeEnum.SingleQueue
@@ -288,9 +288,10 @@ Public Class frmArcDist2
         End Select
         ' Splitting on dots also breaks a dotted ArchiveRootDir into several levels.
         Dim DirectoryArray() As String = INEWSPath.Split(CChar("."))
-        ' Clearing the nodes also clears SelectedNode, which BuildDirectoryTree needs to start at
-        ' the top level.
+        ' BuildDirectoryTree needs SelectedNode cleared with the nodes to start at the top level;
+        ' Mono's Clear leaves it set.
         tvwExample.Nodes.Clear()
+        tvwExample.SelectedNode = Nothing
         BuildDirectoryTree(DirectoryArray)
         tvwExample.ExpandAll()
 
