@@ -10,7 +10,7 @@ Public Class RunTests
         Dim rpm As New ToolStripStatusLabel()
         Dim progress As New ProgressBar()
         Dim result As Distribution.ConversionCompletionFlags
-        Dim saidNow As List(Of String) = Answering(DialogResult.OK, Sub() result = Distribution.DoDistribution(Files.Select(Function(f) New FileInfo(f)).ToArray(), Mode, count, rpm, progress))
+        Dim saidNow As List(Of String) = Answering({DialogResult.OK}, Sub() result = Distribution.DoDistribution(Files.Select(Function(f) New FileInfo(f)).ToArray(), Mode, count, rpm, progress))
         Said = String.Join(vbLf, saidNow)
         Return result
     End Function
@@ -26,7 +26,7 @@ Public Class RunTests
         Dim rpm As New ToolStripStatusLabel()
         Dim progress As New ProgressBar()
         Dim result As Distribution.ConversionCompletionFlags
-        Assert.Empty(Answering(DialogResult.OK, Sub() result = Distribution.DoDistribution({New FileInfo(first), New FileInfo(second)}, Distribution.UploadModeEnum.YearMonth, count, rpm, progress)))
+        Assert.Empty(Answering({DialogResult.OK}, Sub() result = Distribution.DoDistribution({New FileInfo(first), New FileInfo(second)}, Distribution.UploadModeEnum.YearMonth, count, rpm, progress)))
 
         Assert.Equal(Distribution.ConversionCompletionFlags.ConversionComplete, result)
         Assert.Equal(100, progress.Value)
@@ -99,6 +99,7 @@ Public Class RunTests
         FreshStart()
         Dim file As String = WriteRxl(NewFolder(), "r.rxl", Record("20240105", "Q", "A", Story("0")), Record("20240105", "Q", "A", Story("1")),
                                       Record("20240105", "Q", "A", Story("2")), Record("20240105", "Q", "A", Story("3")))
+        RegistryClass.SetReg(Galritra.My.Application.Info.ProductName, "Startup", "UseFullMonthnames", "True")
         ' Two records read before the program was stopped leave this recovery point behind.
         Distribution.rxl = New RXLArchiveClass(file)
         Distribution.rxl.GetRecord()
@@ -113,7 +114,7 @@ Public Class RunTests
 
         Assert.Equal(Distribution.ConversionCompletionFlags.ConversionComplete, Run(Distribution.UploadModeEnum.YearMonth, file))
 
-        Assert.Equal({Story("2"), Story("3")}, Stories("ROOT.2024.JAN"))
+        Assert.Equal({Story("2"), Story("3")}, Stories("ROOT.2024.JANUARY"))
     End Sub
 
     <Fact>

@@ -32,7 +32,7 @@ Public Class RxlArchiveTests
         archive = New RXLArchiveClass(gap)
         Distribution.rxl = archive
         archive.GetRecord()
-        Answering(DialogResult.OK, Sub() Assert.ThrowsAny(Of Exception)(Function() archive.GetRecord()))
+        Answering({DialogResult.OK}, Sub() Assert.ThrowsAny(Of Exception)(Function() archive.GetRecord()))
         Assert.Contains("beyond expected record number", IO.File.ReadAllText(IO.Path.Combine(ProgramFolder, "ArcDistError.log")))
     End Sub
 

@@ -99,10 +99,11 @@ Friend Module Support
     End Function
 
     ''' <summary>
-    ''' Runs Work, answering every message box it shows with Answer, as a user would click, and returns
-    ''' the text of each box. OnPump, when given, runs each time the program lets events through.
+    ''' Runs Work, answering its message boxes in turn with Answers (the last one for any further box),
+    ''' as a user would click, and returns the text of each box. OnPump, when given, runs each time
+    ''' the program lets events through; what it clicks it should post with BeginInvoke.
     ''' </summary>
-    Friend Function Answering(Answer As DialogResult, Work As Action, Optional OnPump As Action = Nothing) As List(Of String)
+    Friend Function Answering(Answers() As DialogResult, Work As Action, Optional OnPump As Action = Nothing) As List(Of String)
         Dim said As New List(Of String)
         Dim clock As New Timer With {.Interval = 20}
         AddHandler clock.Tick,
@@ -110,7 +111,7 @@ Friend Module Support
                 For Each box As Form In Application.OpenForms.Cast(Of Form).ToList()
                     If box.GetType().Name <> "MessageBoxForm" Then Continue For
                     said.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
-                    box.DialogResult = Answer
+                    box.DialogResult = Answers(Math.Min(said.Count, Answers.Length) - 1)
                 Next
                 If OnPump IsNot Nothing Then OnPump()
             End Sub
