@@ -447,7 +447,7 @@ Partial Class frmArcDist2
         Me.lblRejectCount.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblRejectCount.Location = New System.Drawing.Point(371, 272)
         Me.lblRejectCount.Name = "lblRejectCount"
-        Me.lblRejectCount.Size = New System.Drawing.Size(89, 13)
+        Me.lblRejectCount.Size = New System.Drawing.Size(89, 15)
         Me.lblRejectCount.TabIndex = 12
         Me.lblRejectCount.Text = "0"
         Me.lblRejectCount.TextAlign = System.Drawing.ContentAlignment.MiddleRight
