@@ -23,7 +23,7 @@ Public Class FileListTests
             Dim tree As TreeView = CType(main.fldArcDist2.Controls(0), TreeView)
             Dim node As TreeNode = tree.SelectedNode.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "exports")
             GetType(TreeView).GetMethod("OnNodeMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-                Invoke(tree, {New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0)})
+                Invoke(tree, {New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, node.Bounds.X + 2, node.Bounds.Y + 2)})
 
             Assert.Equal({"a.rxl", "b.rxl"}, Listed(main))
             Assert.Equal(folder, RegistryClass.GetReg(Product, "Startup", "Path", ""))

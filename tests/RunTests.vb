@@ -133,29 +133,30 @@ Public Class RunTests
     <Fact>
     Public Sub FailedRunsAreLoggedAndGoWorksOnceTheCauseIsPutRight()
         Dim errorLog As String = Path.Combine(ProgramFolder, "ArcDistError.log")
-        Dim good As String = WriteRxl(NewFolder(), "g.rxl", Record("20240105", "Q", "A", Story("1")), Record("20240105", "Q", "A", Story("2")))
+        Dim good As Func(Of String) = Function() WriteRxl(NewFolder(), "g.rxl", Record("20240105", "Q", "A", Story("1")), Record("20240105", "Q", "A", Story("2")))
 
         FreshStart()
         Distribution.FTPSettings.Password = "wrong"
-        Assert.Equal(Distribution.ConversionCompletionFlags.NoErrors, Run(Distribution.UploadModeEnum.YearMonth, good))
+        Assert.Equal(Distribution.ConversionCompletionFlags.NoErrors, Run(Distribution.UploadModeEnum.YearMonth, good()))
         Assert.Contains("530", Said)
         Assert.Contains("530", IO.File.ReadAllText(errorLog))
 
         FreshStart()
         Dim bad As String = Path.Combine(NewFolder(), "bad.rxl")
-        IO.File.WriteAllText(bad, IO.File.ReadAllText(good).Replace("&lt;p&gt;1", "<p>1"))
+        IO.File.WriteAllText(bad, IO.File.ReadAllText(good()).Replace("&lt;p&gt;1", "<p>1"))
         Assert.Equal(Distribution.ConversionCompletionFlags.ConversionCancelledByError, Run(Distribution.UploadModeEnum.YearMonth, bad))
         Assert.Contains("BadXMLRecord.log", Said)
         Assert.Contains("XML will not load", IO.File.ReadAllText(errorLog))
         Assert.Contains("<p>1", IO.File.ReadAllText(Path.Combine(ProgramFolder, "BadXMLRecord.log")))
 
         FreshStart()
-        Assert.Equal(Distribution.ConversionCompletionFlags.ConversionCancelledByError, Run(Distribution.UploadModeEnum.SingleQueue, good))
+        Dim file As String = good()
+        Assert.Equal(Distribution.ConversionCompletionFlags.ConversionCancelledByError, Run(Distribution.UploadModeEnum.SingleQueue, file))
         Assert.Contains("not a queue", Said)
         Assert.Contains("not a queue", IO.File.ReadAllText(errorLog))
         IO.File.WriteAllText(Path.Combine(ServerFolder, "ROOT", FtpServer.QueueMarker), "")
 
-        Assert.Equal(Distribution.ConversionCompletionFlags.ConversionComplete, Run(Distribution.UploadModeEnum.SingleQueue, good))
+        Assert.Equal(Distribution.ConversionCompletionFlags.ConversionComplete, Run(Distribution.UploadModeEnum.SingleQueue, file))
         Assert.Equal({Story("1"), Story("2")}, Stories("ROOT"))
     End Sub
 End Class

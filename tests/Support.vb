@@ -11,7 +11,8 @@ Imports Galritra
 Friend Module Support
     Friend Const User As String = "editor"
     Friend Const Password As String = "secret"
-    Friend ReadOnly ServerFolder As String = Path.Combine(Path.GetTempPath(), "galritra-tests-server")
+    Private ReadOnly TestFolder As String = Path.Combine(Path.GetTempPath(), "galritra-tests")
+    Friend ReadOnly ServerFolder As String = Path.Combine(TestFolder, "server")
     Private _Server As FtpServer
 
     Friend ReadOnly Property ProgramFolder As String
@@ -21,7 +22,7 @@ Friend Module Support
     End Property
 
     ''' <summary>
-    ''' Forgets every saved setting and log, starts the stand-in server on an empty tree holding only
+    ''' Forgets every saved setting, log and test file, starts the stand-in server on an empty tree holding only
     ''' the archive root ROOT (a queue or a folder), and saves settings that point at it.
     ''' </summary>
     Friend Sub FreshStart(Optional RootIsQueue As Boolean = False, Optional Passive As Boolean = False)
@@ -29,7 +30,7 @@ Friend Module Support
             _Server = New FtpServer(ServerFolder, User, Password)
             _Server.Start()
         End If
-        If Directory.Exists(ServerFolder) Then Directory.Delete(ServerFolder, True)
+        If Directory.Exists(TestFolder) Then Directory.Delete(TestFolder, True)
         Directory.CreateDirectory(Path.Combine(ServerFolder, "ROOT"))
         If RootIsQueue Then File.WriteAllText(Path.Combine(ServerFolder, "ROOT", FtpServer.QueueMarker), "")
         For Each log As String In {"ArcDistError.log", "LostFiles.rxl", "BadXMLRecord.log"}
@@ -93,7 +94,7 @@ Friend Module Support
     End Function
 
     Friend Function NewFolder() As String
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "galritra-tests-" & Guid.NewGuid().ToString("N"))
+        Dim folder As String = Path.Combine(TestFolder, Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Return folder
     End Function

@@ -113,6 +113,8 @@ Namespace LogicNP.FolderViewControl
         End Sub
 
         Private Sub _tree_NodeMouseClick(sender As Object, e As TreeNodeMouseClickEventArgs) Handles _tree.NodeMouseClick
+            ' A click on the expander only opens the folder.
+            If Not e.Node.Bounds.Contains(e.Location) Then Return
             Dim node As FolderViewNode = CType(e.Node, FolderViewNode)
             _tree.SelectedNode = node
             ShowFiles(node)
