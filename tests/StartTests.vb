@@ -10,6 +10,7 @@ Public Class StartTests
         RegistryClass.SetReg(Galritra.My.Application.Info.ProductName, "Startup", "Path", folder)
         RegistryClass.SetReg(Galritra.My.Application.Info.ProductName, "Startup", "UploadMode", "2")
         RegistryClass.SetReg(Galritra.My.Application.Info.ProductName, "Startup", "UseFullMonthnames", "True")
+        RegistryClass.SetReg(Galritra.My.Application.Info.ProductName, "Startup", "SampleMode", "True")
 
         Dim main As frmArcDist2 = OpenMainWindow()
         Try
@@ -18,6 +19,8 @@ Public Class StartTests
             Assert.Equal("ROOT", main.lblFolderData.Text)
             Assert.Equal("127.0.0.1", main.lblIPAddressData.Text)
             Assert.Equal(1, main.flvArcDist2.ItemCount)
+            Assert.Equal("Sample Mode ON!", main.tsSampler.Text)
+            Assert.True(Distribution.YMSampleMode)
             Dim node As TreeNode = main.tvwExample.Nodes(0)
             Dim path As New List(Of String)
             Do
