@@ -331,7 +331,7 @@ Partial Class frmFTPSettings
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.grpFTPSettings)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
-        Me.MaximumSize = New System.Drawing.Size(355, 686)
+        Me.MaximumSize = New System.Drawing.Size(355, 720)
         Me.MinimumSize = New System.Drawing.Size(355, 389)
         Me.Name = "frmFTPSettings"
         Me.ShowInTaskbar = False
