@@ -52,9 +52,8 @@ Public Class RXLArchiveClass
 
         End Sub
         Private Function ValidateQName(ByRef QName As String, Optional ReplaceIllegalWith As String = "") As String
-            ' Static, so the array is built once and shared by every record. The entry ",\"
-            ' matches only a comma followed by a backslash, not either character alone.
-            Static IllegalChar() As String = New String() {"?", "/", ",\", "|", "<", ">", "*", ".", ":", """"}
+            ' Static, so the array is built once and shared by every record.
+            Static IllegalChar() As String = New String() {"?", "/", ",", "\", "|", "<", ">", "*", ".", ":", """"}
 
             For i As Integer = 0 To IllegalChar.Length - 1
                 If QName.Contains(IllegalChar(i)) Then
@@ -79,7 +78,7 @@ Public Class RXLArchiveClass
         _Filename = Filename
         If My.Computer.FileSystem.FileExists(Filename) Then
             _rxlFile = New IO.StreamReader(Filename, System.Text.Encoding.UTF8)
-            Offset = -1
+            Offset = 0
             GetRXLHeader(New System.IO.FileInfo(Filename))
         End If
 
@@ -140,6 +139,7 @@ Public Class RXLArchiveClass
                 Else
                     ' Returns -1 when no record tag is found before the start of the file. A parse
                     ' failure returns 0 instead.
+                    filestream.Close()
                     Return -1
                 End If
                 filetext = Chr(filestream.ReadByte) & filetext
@@ -180,14 +180,15 @@ Public Class RXLArchiveClass
         Dim sb As New Text.StringBuilder()
         Dim InChar As String = New String(String.Empty)
 
-        ' Skips leading bytes until the first "<", the start of the header element.
-        Do Until InChar.StartsWith("<")
+        ' Skips leading bytes until the first "<", the start of the header element. Both reads stop
+        ' at the end of the file.
+        Do Until InChar.StartsWith("<") OrElse filestream.Position >= filestream.Length
             InChar = Chr(filestream.ReadByte)
         Loop
         sb.Append(InChar)
         ' Reads on until a CRLF follows non-blank text, so the header tag must sit on its own
         ' line.
-        While Not sb.ToString.Contains(vbCrLf) OrElse sb.ToString.Trim.Length <= 0   'could get a blank line from edited RXL file or new installation
+        While (Not sb.ToString.Contains(vbCrLf) OrElse sb.ToString.Trim.Length <= 0) AndAlso filestream.Position < filestream.Length   'could get a blank line from edited RXL file or new installation
             sb.Append(Chr(filestream.ReadByte))
         End While
         filestream.Close()

@@ -127,8 +127,8 @@ Friend Module Distribution
         ReadOnly Property Path() As IO.DirectoryInfo
             Get
                 Dim retval As IO.DirectoryInfo
-                ' Needs a stored file; Filename is Nothing when none is stored.
-                If Filename.Exists Then
+                ' Nothing when no file is stored or the stored file is gone.
+                If Filename IsNot Nothing AndAlso Filename.Exists Then
                     retval = Filename.Directory
                 Else
                     retval = Nothing
@@ -223,7 +223,14 @@ Friend Module Distribution
 
                 Else
 
-                    rxl = New RXLArchiveClass(RF.FullName)
+                    ' A file whose header will not load ends the run with an error.
+                    Try
+                        rxl = New RXLArchiveClass(RF.FullName)
+                    Catch ex As Exception
+                        Logger.Logit(ex.Message, False)
+                        RetVal = ConversionCompletionFlags.ConversionCancelledByError
+                        Exit For
+                    End Try
 
                 End If
                 rxl.UseLongMonthNames = CBool(RegistryClass.GetReg(My.Application.Info.ProductName, "Startup", "UseFullMonthnames", "False"))
@@ -235,14 +242,16 @@ Friend Module Distribution
                     ' Example: 250 records already read of 1000 gives 25.
                     ProgressBar.Value = (rxl.RecordCount / LastRecord) * 100
                     ' Recovery is marked before the first record, so a crash anywhere in the file
-                    ' leaves a resumable position in the registry.
-                    Recovery.Filename = RF
+                    ' leaves a resumable position in the registry. A resumed file keeps its stored
+                    ' name, and the files after it start from their beginning.
+                    If Not Distribution.Recovery.PendingRecovery Then Recovery.Filename = RF
                     Recovery.RecoveryIndicated = True
+                    Distribution.Recovery.PendingRecovery = False
 
                     Do Until rxl.EndOfRXL
                         If Not bCancelConversion Then
 
-
+                            Dim RecordStart As Long = rxl.Offset
                             Try
 
                                 RXLRecord = rxl.GetRecord
@@ -261,8 +270,8 @@ Friend Module Distribution
                                 GoTo Cancel
                             End Try
                             ' The resume position is saved after each read and before the upload,
-                            ' so it follows what was read, not what was sent. SessionRecords gets
-                            ' the same value as RecordNumber.
+                            ' so it follows what was read; a failed upload puts it back to the start
+                            ' of that record. SessionRecords gets the same value as RecordNumber.
                             Recovery.Offset = rxl.Offset
                             Recovery.RecordNumber = rxl.RecordCount
                             Recovery.SessionRecords = rxl.RecordCount
@@ -298,6 +307,9 @@ Friend Module Distribution
 
 
                                 Catch ex As Exception
+                                    Recovery.Offset = RecordStart
+                                    Recovery.RecordNumber = rxl.RecordCount - 1
+                                    Recovery.SessionRecords = rxl.RecordCount - 1
                                     MSG = "Upload Error: " & ex.Message
                                     Logger.Logit(MSG, False)
                                     MsgBox(MSG, MsgBoxStyle.Critical)
@@ -418,7 +430,11 @@ Cancel:
                 Thread.Sleep(15000)
                 Cursor.Current = Cursors.Default
             End If
-            .Connect(FTPSettings.IPAddress)
+            Try
+                .Connect(FTPSettings.IPAddress)
+            Catch ex As Exception
+                Logger.Logit(ex.Message, False)
+            End Try
             If .Connected Then
                 Try
                     .Login(FTPSettings.UserName, FTPSettings.Password)
@@ -472,16 +488,16 @@ Cancel:
             Try
                 ' RecordDate is read as four year digits, two month digits and two day digits.
                 ' Under an English culture with short names, month "03" becomes "MAR". MonthDay
-                ' joins year, month name and day, and the fallback slices it at 0, 4 and 7 as a
-                ' three-letter month.
+                ' joins year, month name and day, and the fallback slices it back into the
+                ' year, a month name of any length and the day.
                 year = ArchiveRecord.RecordDate.Substring(0, 4)
                 mo = MonthName(ArchiveRecord.RecordDate.Substring(4, 2), Not rxl.UseLongMonthNames).ToUpper
                 dy = ArchiveRecord.RecordDate.Substring(6, 2)
                 MonthDay = year & mo & dy
             Catch ex As Exception
                 year = MonthDay.Substring(0, 4)
-                mo = MonthDay.Substring(4, 3)
-                dy = MonthDay.Substring(7, 2)
+                mo = MonthDay.Substring(4, MonthDay.Length - 6)
+                dy = MonthDay.Substring(MonthDay.Length - 2)
 
             End Try
             Dim Queue As String = CStr(ArchiveRecord.iNEWSQueue)
@@ -508,7 +524,8 @@ Cancel:
 
             End Select
 
-            FullFolder = FTPSettings.ArchiveRootDir & "." & Qstring
+            FullFolder = FTPSettings.ArchiveRootDir
+            If Qstring.Length > 0 Then FullFolder &= "." & Qstring
 
             'Try to change to the required folder: full-folder
 
@@ -586,8 +603,8 @@ Cancel:
                         MSG = "UploadToINews Method Reports: Upload Failed for record: " & ArchiveRecord.Recordnumber.ToString & Environment.NewLine &
                                   "    " & ex.Message
                         Logger.Logit(MSG, False)
-                        ' After a successful reconnect the Do exits and the method returns; the
-                        ' record that failed is logged but not sent again here.
+                        ' After a successful reconnect the record that failed is sent again from
+                        ' the top of the While.
                         If iAttempts < FTPSettings.MaxRecoveryLogins Then
                             'Try to reconnnect to the iNEWS server
                             Try
@@ -598,6 +615,7 @@ Cancel:
                                 Throw New Exception(ex1.Message, ex1.InnerException)
                             End Try
 
+Reconnect:
                             Cursor.Current = Cursors.WaitCursor
                             Logger.Logit("Will try to reconnect to iNEWS in 15 seconds...", False)
                             Thread.Sleep(1000)
@@ -610,7 +628,7 @@ Cancel:
                                     If iTotalRetries < 2 Then
 
                                         iTotalRetries += 1
-                                        Continue While
+                                        GoTo Reconnect
                                     Else
                                         Logger.Logit((iTotalRetries + 1).ToString & " Retries after reconnection to iNEWS failed!", False)
                                         Throw New System.ArgumentException(MSG)
@@ -618,7 +636,7 @@ Cancel:
 
                                 Else
                                     iAttempts += 1
-
+                                    Continue While
                                 End If
 
                             Catch ex1 As Exception

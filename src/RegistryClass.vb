@@ -80,16 +80,25 @@ Public Class RegistryClass
         End Select
 
         Dim oCompanyKey As RegistryKey = oBaseParentSubKey.OpenSubKey(COMPANY_NAME, True)
-        Dim oAppKey As RegistryKey = oCompanyKey.OpenSubKey(AppName, True)
+        Dim oAppKey As RegistryKey = Nothing
+        If oCompanyKey IsNot Nothing Then oAppKey = oCompanyKey.OpenSubKey(AppName, True)
+        ' Nothing was ever saved for this application, so there is nothing to delete.
+        If oAppKey Is Nothing Then
+            oBaseParentSubKey.Close()
+            If oCompanyKey IsNot Nothing Then oCompanyKey.Close()
+            Exit Sub
+        End If
 
         ' A Key without a Section falls through to the last branch and removes the whole
         ' application key.
         If Key.Length <> 0 And Section.Length <> 0 Then
             Dim oSectionKey As RegistryKey = oAppKey.OpenSubKey(Section, True)
-            oSectionKey.DeleteValue(Key, False)
-            oSectionKey.Close()
+            If oSectionKey IsNot Nothing Then
+                oSectionKey.DeleteValue(Key, False)
+                oSectionKey.Close()
+            End If
         ElseIf Section.Length <> 0 Then
-            oAppKey.DeleteSubKeyTree(Section)
+            oAppKey.DeleteSubKeyTree(Section, False)
         Else
             oCompanyKey.DeleteSubKeyTree(AppName)
         End If
@@ -104,9 +113,13 @@ Public Class RegistryClass
         ' Only one leading dot is removed, so ".abc" and "abc" both write HKCR\.abc and HKCR\abc.
         If sExt.StartsWith(".") Then sExt = sExt.Substring(1)
 
-        My.Computer.Registry.ClassesRoot.CreateSubKey("." & sExt).SetValue("", sExt, RegistryValueKind.String)
-        ' The quotes around %l keep a path with spaces as one argument.
-        My.Computer.Registry.ClassesRoot.CreateSubKey(sExt & "\shell\open\command").SetValue("", My.Application.Info.DirectoryPath & " ""%l"" ", RegistryValueKind.String)
+        Dim oExtKey As RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey("." & sExt)
+        oExtKey.SetValue("", sExt, RegistryValueKind.String)
+        oExtKey.Close()
+        ' The quotes around the program and %l keep paths with spaces as one argument each.
+        Dim oCommandKey As RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(sExt & "\shell\open\command")
+        oCommandKey.SetValue("", """" & Application.ExecutablePath & """ ""%l"" ", RegistryValueKind.String)
+        oCommandKey.Close()
     End Sub
 
     ''' <summary>

@@ -17,12 +17,12 @@ Public Class frmArcDist2
             Next
 
             ' The vertical test uses only the primary screen's height, while the horizontal test
-            ' uses the summed width of all screens. With two 1920-wide screens, TotalWidth is
-            ' 3840. A 400-wide form at Left 3700 gives 3700 + 200, which is not below 3840, so
-            ' nothing is saved.
+            ' uses the left edge and the summed width of all screens. With two 1920-wide screens,
+            ' TotalWidth is 3840. A 400-wide form at Left 3700 gives 3700 + 200, which is not below
+            ' 3840, so nothing is saved.
             If Me.Top > -1 Then
                 If Me.Top + (Me.Height \ 2) < My.Computer.Screen.Bounds.Height Then
-                    If Me.Left > -1 Then
+                    If Me.Left >= SystemInformation.VirtualScreen.Left Then
                         If Me.Left + (Me.Width \ 2) < TotalWidth Then
                             'We know that there is at least one screen out there and the top left corner of the form will be immediately visible...Save these things..
                             SetReg(My.Application.Info.ProductName, "Startup", "Top", Me.Top)
@@ -101,6 +101,7 @@ Public Class frmArcDist2
     Private Sub FTPSettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FTPSettingsToolStripMenuItem.Click
         DoFTPSettings()
         ShowFTPSettings()
+        MakeTreeExample(UploadMode)
     End Sub
 
     Private Sub DoFTPSettings()

@@ -94,27 +94,59 @@ Public Class RunTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub AResumedRunStartsAfterTheLastRecordRead()
-        FreshStart()
-        Dim file As String = WriteRxl(NewFolder(), "r.rxl", Record("20240105", "Q", "A", Story("0")), Record("20240105", "Q", "A", Story("1")),
-                                      Record("20240105", "Q", "A", Story("2")), Record("20240105", "Q", "A", Story("3")))
-        RegistryClass.SetReg(Galritra.My.Application.Info.ProductName, "Startup", "UseFullMonthnames", "True")
-        ' Two records read before the program was stopped leave this recovery point behind.
-        Distribution.rxl = New RXLArchiveClass(file)
-        Distribution.rxl.GetRecord()
-        Distribution.rxl.GetRecord()
+    ''' <summary>
+    ''' Leaves the recovery point that a program stopped after reading Records records of File leaves
+    ''' behind, with Yes answered to resume at the next start.
+    ''' </summary>
+    Private Shared Sub StoppedAfter(File As String, Records As Integer)
+        Distribution.rxl = New RXLArchiveClass(File)
+        For i As Integer = 1 To Records
+            Distribution.rxl.GetRecord()
+        Next
         With Distribution.Recovery
-            .Filename = New FileInfo(file)
+            .Filename = New FileInfo(File)
             .Offset = Distribution.rxl.Offset
             .RecordNumber = Distribution.rxl.RecordCount
             .RecoveryIndicated = True
             .PendingRecovery = True
         End With
+    End Sub
 
+    <Fact>
+    Public Sub AResumedRunStartsAfterTheLastRecordReadAndSendsTheNextFilesWhole()
+        FreshStart()
+        Dim folder As String = NewFolder()
+        Dim file As String = WriteRxl(folder, "r.rxl", Record("20240105", "Q", "A", Story("0")), Record("20240105", "Q", "A", Story("1")),
+                                      Record("20240105", "Q", "A", Story("2")), Record("20240105", "Q", "A", Story("3")))
+        Dim other As String = WriteRxl(folder, "s.rxl", Record("20240106", "Q", "A", Story("s0")), Record("20240106", "Q", "A", Story("s1")))
+        RegistryClass.SetReg(Galritra.My.Application.Info.ProductName, "Startup", "UseFullMonthnames", "True")
+        StoppedAfter(file, 2)
+
+        Assert.Equal(Distribution.ConversionCompletionFlags.ConversionComplete, Run(Distribution.UploadModeEnum.YearMonth, file, other))
+
+        Assert.Equal({Story("2"), Story("3"), Story("s0"), Story("s1")}, Stories("ROOT.2024.JANUARY"))
+    End Sub
+
+    <Fact>
+    Public Sub AFailedResumeKeepsItsFileAndTheStoryThatFailedIsSentWhenItResumes()
+        FreshStart()
+        Directory.CreateDirectory(Path.Combine(ServerFolder, "ROOT", "2024", "MAR"))
+        Dim folder As String = NewFolder()
+        Dim file As String = WriteRxl(folder, "r.rxl", Record("20240105", "Q", "A", Story("0")), Record("20240105", "Q", "A", Story("1")),
+                                      Record("20240305", "Q", "A", Story("2")), Record("20240105", "Q", "A", Story("3")))
+        Dim selected As String = WriteRxl(folder, "s.rxl", Record("20240106", "Q", "A", Story("s0")), Record("20240106", "Q", "A", Story("s1")))
+        StoppedAfter(file, 1)
+        ' The user then selects another file.
+
+        Assert.Equal(Distribution.ConversionCompletionFlags.ConversionCancelledByError, Run(Distribution.UploadModeEnum.YearMonth, selected))
+        Assert.Contains("not a queue", Said)
+        Assert.Equal(file, Distribution.Recovery.Filename.FullName)
+
+        IO.File.WriteAllText(Path.Combine(ServerFolder, "ROOT", "2024", "MAR", FtpServer.QueueMarker), "")
+        Distribution.Recovery.PendingRecovery = True
         Assert.Equal(Distribution.ConversionCompletionFlags.ConversionComplete, Run(Distribution.UploadModeEnum.YearMonth, file))
-
-        Assert.Equal({Story("2"), Story("3")}, Stories("ROOT.2024.JANUARY"))
+        Assert.Equal({Story("1"), Story("3")}, Stories("ROOT.2024.JAN"))
+        Assert.Equal({Story("2")}, Stories("ROOT.2024.MAR"))
     End Sub
 
     <Fact>
@@ -148,6 +180,10 @@ Public Class RunTests
         Assert.Contains("BadXMLRecord.log", Said)
         Assert.Contains("XML will not load", IO.File.ReadAllText(errorLog))
         Assert.Contains("<p>1", IO.File.ReadAllText(Path.Combine(ProgramFolder, "BadXMLRecord.log")))
+        Dim lineFeeds As String = Path.Combine(NewFolder(), "lf.rxl")
+        IO.File.WriteAllText(lineFeeds, IO.File.ReadAllText(good()).Replace(vbCrLf, vbLf))
+        Assert.Equal(Distribution.ConversionCompletionFlags.ConversionCancelledByError, Run(Distribution.UploadModeEnum.YearMonth, lineFeeds))
+        Assert.Contains("BadXMLRecord.log", Said)
 
         FreshStart()
         Dim file As String = good()

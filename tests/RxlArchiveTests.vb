@@ -17,6 +17,10 @@ Public Class RxlArchiveTests
         Assert.Equal(2, archive.GetRecord().Recordnumber)
         Assert.Null(archive.GetRecord())
         Assert.True(archive.EndOfRXL)
+
+        Dim headerOnly As String = IO.Path.Combine(NewFolder(), "header.rxl")
+        IO.File.WriteAllText(headerOnly, IO.File.ReadAllLines(file)(0))
+        Assert.Equal("WKRP", New RXLArchiveClass(headerOnly).RXLHeader.SiteID)
     End Sub
 
     <Fact>
@@ -39,6 +43,6 @@ Public Class RxlArchiveTests
     <Fact>
     Public Sub QueueNamesGetDashesForCharactersAQueueCannotHold()
         Dim record As New RXLArchiveClass.RXLRecord(0, "20240105", "A?B/C|D<E>F*G.H:I""J,\K", "A", "f", "")
-        Assert.Equal("A-B-C-D-E-F-G-H-I-J-K", record.iNEWSQueue)
+        Assert.Equal("A-B-C-D-E-F-G-H-I-J--K", record.iNEWSQueue)
     End Sub
 End Class

@@ -6,6 +6,7 @@ Public Class SettingsTests
     Public Sub SavedSettingsComeBackWhileATestSettingsObjectLeavesThemAlone()
         FreshStart()
         RegistryClass.DelReg(Galritra.My.Application.Info.ProductName)
+        RegistryClass.DelReg(Galritra.My.Application.Info.ProductName)
         Dim none As New FTPSettingsClass()
         Assert.Equal({"", "", "", "", "21", "3", "False"}, {none.IPAddress, none.UserName, none.Password, none.ArchiveRootDir, none.FTPPort.ToString(), none.MaxRecoveryLogins.ToString(), none.UsePassive.ToString()})
 
@@ -19,6 +20,8 @@ Public Class SettingsTests
             .UsePassive = True
         End With
         Dim unsaved As New FTPSettingsClass("10.1.2.3", "other", "pw", "ELSEWHERE", 21, False)
+
+        RegistryClass.DelReg(Galritra.My.Application.Info.ProductName, "Recovery", "File")
 
         Dim saved As New FTPSettingsClass()
         Assert.Equal({"127.0.0.1", User, Password, "ROOT", "2121", "5", "True"}, {saved.IPAddress, saved.UserName, saved.Password, saved.ArchiveRootDir, saved.FTPPort.ToString(), saved.MaxRecoveryLogins.ToString(), saved.UsePassive.ToString()})
@@ -59,6 +62,12 @@ Public Class SettingsTests
             Assert.Equal({"Save settings?" & Environment.NewLine & "Are You Sure?"}, said)
             Assert.Equal("producer", main.lblUsernameData.Text)
             Assert.Equal("producer", New FTPSettingsClass().UserName)
+
+            Dim again As New frmFTPSettings()
+            again.Show()
+            again.txtMaxRecoveryLogins.Text = "4.0"
+            Answering({DialogResult.Yes}, Sub() again.btnOK.PerformClick())
+            Assert.Equal(4, New FTPSettingsClass().MaxRecoveryLogins)
         Finally
             CloseMainWindow()
         End Try
@@ -74,10 +83,32 @@ Public Class SettingsTests
             Assert.Equal(Galritra.My.Resources.smile.GetPixel(0, 0), CType(dialog.picFTPStatus.Image, Drawing.Bitmap).GetPixel(0, 0))
             Assert.Contains("230 User logged in", dialog.txtFTPReplies.Lines)
 
+            dialog.txtDirectory.Text = "NOWHERE"
+            dialog.btnTest.PerformClick()
+            Assert.Equal(Galritra.My.Resources.sad.GetPixel(0, 0), CType(dialog.picFTPStatus.Image, Drawing.Bitmap).GetPixel(0, 0))
+
             dialog.txtPassword.Text = "wrong"
             Dim said As List(Of String) = Answering({DialogResult.OK}, Sub() dialog.btnTest.PerformClick())
             Assert.Contains("530", Assert.Single(said))
             Assert.Equal(Galritra.My.Resources.sad.GetPixel(0, 0), CType(dialog.picFTPStatus.Image, Drawing.Bitmap).GetPixel(0, 0))
+        Finally
+            dialog.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnAddressBoxTakesDigitsOnlyAndMayBeEmptied()
+        FreshStart()
+        Dim dialog As New frmFTPSettings()
+        dialog.Show()
+        Try
+            ' A window manager raises Activated when the dialog comes up; the checks start there.
+            GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, {EventArgs.Empty})
+            Dim octet As TextBox = CType(dialog.Controls.Find("txtIPFour", True).Single(), TextBox)
+            dialog.ActiveControl = octet
+            Assert.Equal({"Cannot insert non-numeric items!"}, Answering({DialogResult.OK}, Sub() octet.Text = "x"))
+            octet.Text = "1"
+            Assert.Empty(Answering({DialogResult.OK}, Sub() octet.Text = ""))
         Finally
             dialog.Dispose()
         End Try

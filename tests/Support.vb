@@ -36,11 +36,7 @@ Friend Module Support
         For Each log As String In {"ArcDistError.log", "LostFiles.rxl", "BadXMLRecord.log"}
             File.Delete(Path.Combine(ProgramFolder, log))
         Next
-        Try
-            RegistryClass.DelReg(Galritra.My.Application.Info.ProductName)
-        Catch ex As Exception When TypeOf ex Is NullReferenceException OrElse TypeOf ex Is ArgumentException
-            ' Nothing was saved yet.
-        End Try
+        RegistryClass.DelReg(Galritra.My.Application.Info.ProductName)
         Distribution.FTPSettings = New FTPSettingsClass With {.IPAddress = "127.0.0.1", .UserName = User, .Password = Password,
                                                                .ArchiveRootDir = "ROOT", .FTPPort = 21, .UsePassive = Passive}
         Distribution.Recovery = New Distribution.RecoveryInfo()

@@ -156,12 +156,13 @@ Public Class FtpServer
 
     ''' <summary>
     ''' A dot path: one that begins with "." starts at the current folder, any other at the top.
-    ''' Names match whatever their case; empty names are passed over.
+    ''' Names match whatever their case; a path with an empty name, such as "ROOT.", names no folder.
     ''' </summary>
     Private Function Resolve(S As Session, DotPath As String) As List(Of String)
-        Dim folder As New List(Of String)(If(DotPath.StartsWith("."), S.Current, New List(Of String)))
-        For Each name As String In DotPath.Split("."c)
-            If name.Length = 0 Then Continue For
+        Dim relative As Boolean = DotPath.StartsWith(".")
+        Dim folder As New List(Of String)(If(relative, S.Current, New List(Of String)))
+        For Each name As String In If(relative, DotPath.Substring(1), DotPath).Split("."c)
+            If name.Length = 0 Then Return Nothing
             Dim match As String = Nothing
             For Each candidate As String In Directory.GetDirectories(DiskPath(folder))
                 If String.Equals(Path.GetFileName(candidate), name, StringComparison.OrdinalIgnoreCase) Then match = Path.GetFileName(candidate)
