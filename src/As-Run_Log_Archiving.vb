@@ -13,10 +13,10 @@ Public Class RXLArchiveClass
     Private _Filename As String
     Public Class RXLHeaderClass
 
-        Public Property SiteID As String = New String(String.Empty)
-        Public Property OriginalPath As String = New String(String.Empty)
-        Public Property Version As String = New String(String.Empty)
-        Public Property ConversionDate As String = New String(String.Empty)
+        Public Property SiteID As String = String.Empty
+        Public Property OriginalPath As String = String.Empty
+        Public Property Version As String = String.Empty
+        Public Property ConversionDate As String = String.Empty
 
         Public Sub New()
 
@@ -30,11 +30,11 @@ Public Class RXLArchiveClass
     End Class
     Public Class RXLRecord
         Public Property Recordnumber As Integer = -1
-        Public Property RecordDate As String = New String(String.Empty)
-        Public Property iNEWSQueue As String = New String(String.Empty)
-        Public Property RolodexLetter As String = New String(String.Empty)
-        Public Property OriginalFile As String = New String(String.Empty)
-        Public Property NSMLRecord As String = New String(String.Empty)
+        Public Property RecordDate As String = String.Empty
+        Public Property iNEWSQueue As String = String.Empty
+        Public Property RolodexLetter As String = String.Empty
+        Public Property OriginalFile As String = String.Empty
+        Public Property NSMLRecord As String = String.Empty
         Public Sub New()
 
         End Sub
@@ -122,7 +122,7 @@ Public Class RXLArchiveClass
 
     Private Function GetLastRecord() As Long
         Dim filestream As IO.FileStream
-        Dim filetext As String = New String(String.Empty)
+        Dim filetext As String = String.Empty
 
         filestream = New IO.FileStream(Me._Filename, FileMode.Open, FileAccess.Read)
 
@@ -178,7 +178,7 @@ Public Class RXLArchiveClass
 
         Dim filestream As New IO.FileStream(Filename.FullName, FileMode.Open, FileAccess.Read)
         Dim sb As New Text.StringBuilder()
-        Dim InChar As String = New String(String.Empty)
+        Dim InChar As String = String.Empty
 
         ' Skips leading bytes until the first "<", the start of the header element. Both reads stop
         ' at the end of the file.
@@ -218,7 +218,7 @@ Public Class RXLArchiveClass
 
     Public Function GetRecord() As RXLRecord
         Dim sb As New Text.StringBuilder
-        Dim InChar As String = New String(String.Empty)
+        Dim InChar As String = String.Empty
         Dim RecNumber As Long = -1
         Dim xdoc As New XmlDocument()
         ' Records numbered below rxl.RecordCount are read and discarded. A higher number means the

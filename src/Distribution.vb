@@ -848,7 +848,7 @@ Reconnect:
     ''' </summary>
     Private Sub SaveLostFile(ByVal rxl As RXLArchiveClass.RXLRecord)
         Dim path As String = My.Application.Info.DirectoryPath
-        Dim f As New String(IO.Path.Combine(path, "LostFiles.rxl"))
+        Dim f As String = IO.Path.Combine(path, "LostFiles.rxl")
 
         Dim s As String = vbCrLf & "<RecordNumber=" & rxl.Recordnumber.ToString & " RecordDate=" & rxl.RecordDate & "/>" & vbCrLf & rxl.NSMLRecord
 

@@ -330,7 +330,7 @@ Public Class frmArcDist2
     End Sub
 
     Private Sub DocumentationToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DocumentationToolStripMenuItem.Click
-        Dim path As String = New String(System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Documentation\Archive Distribution Utility 2.pdf"))
+        Dim path As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Documentation\Archive Distribution Utility 2.pdf")
         If My.Computer.FileSystem.FileExists(path) Then
             Process.Start(path)
         Else
