@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Xml
-Imports System.IO.Compression
 Imports System.Text
 ''' <summary>
 ''' Reads an as-run export sequentially from a saved position. Offset mirrors the byte position so a

@@ -1,4 +1,3 @@
-Imports Xceed.FileSystem
 Imports System.Threading
 Imports Xceed.Ftp
 Imports System.IO
@@ -385,7 +384,6 @@ Cancel:
     ''' </summary>
     Private Sub UploadRecord(ByVal ArchiveRecord As RXLArchiveClass.RXLRecord, ByVal UploadMode As UploadModeEnum, ByRef ElapsedMilliseconds As Integer)
         Dim MSG As String = String.Empty
-        Dim FTPSets As New FTPSettingsClass
         SW = Stopwatch.StartNew()
         Try
             If iNEWSFTP.Connected Then
@@ -500,7 +498,7 @@ Cancel:
                 dy = MonthDay.Substring(MonthDay.Length - 2)
 
             End Try
-            Dim Queue As String = CStr(ArchiveRecord.iNEWSQueue)
+            Dim Queue As String = ArchiveRecord.iNEWSQueue
 
 
             'Select one of the required structure paths depending on the upload mode required
@@ -561,7 +559,6 @@ Cancel:
             Do
                 Try
 
-                    'NEW  New load method
                     Distribution.iNEWSFTP.SendFile(New IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(ArchiveRecord.NSMLRecord)), "nsml" & Guid.NewGuid.ToString)
 
                     FTPAttempts = 0

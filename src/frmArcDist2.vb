@@ -57,7 +57,7 @@ Public Class frmArcDist2
         Dim Path As String = GetReg(My.Application.Info.ProductName, "Startup", "Path", My.Computer.FileSystem.SpecialDirectories.Desktop)
         fldArcDist2.SelectNode(Path, True, True)
 
-        UploadMode = CInt(GetReg(My.Application.Info.ProductName, "Startup", "UploadMode", 1))
+        UploadMode = CInt(GetReg(My.Application.Info.ProductName, "Startup", "UploadMode", UploadModeEnum.YearMonth))
 
         ' Setting Checked here raises the radio's CheckedChanged handler, which writes UploadMode
         ' back to the registry, rebuilds the example tree and sets chkFullMonthNames.Enabled. A
