@@ -153,7 +153,7 @@ Public Class RXLArchiveClass
                 ' restores it.
                 If filetext.Contains("</GALRITRA") Then filetext = filetext.Replace("</GALRITRA", "</GALRITRA>")
             End If
-            Dim dummy As String
+            Dim LastRecordNumber As String
             Dim xdoc As New XmlDocument
             Try
                 xdoc.LoadXml(filetext)
@@ -162,9 +162,9 @@ Public Class RXLArchiveClass
                 MsgBox("Error loading last record for determining record count: " & vbCrLf & ex.Message)
                 Return 0
             End Try
-            dummy = xdoc.GetElementsByTagName("NRCS_RECORD").Item(0).Attributes.GetNamedItem("RECORDNUMBER").InnerText
-            If IsNumeric(dummy) Then
-                Return CLng(dummy)
+            LastRecordNumber = xdoc.GetElementsByTagName("NRCS_RECORD").Item(0).Attributes.GetNamedItem("RECORDNUMBER").InnerText
+            If IsNumeric(LastRecordNumber) Then
+                Return CLng(LastRecordNumber)
             End If
 
 
@@ -217,17 +217,17 @@ Public Class RXLArchiveClass
 
     Public Function GetRecord() As RXLRecord
         Dim sb As New Text.StringBuilder
-        Dim InChar As String = String.Empty
+        Dim CurrentLine As String = String.Empty
         Dim RecNumber As Long = -1
         Dim xdoc As New XmlDocument()
         ' Records numbered below rxl.RecordCount are read and discarded. A higher number means the
         ' resume point overshot.
         While Not RecNumber = rxl.RecordCount
-            InChar = String.Empty
+            CurrentLine = String.Empty
             sb.Clear()
-            Do Until InChar.StartsWith("<NRCS_RECORD ") Or _rxlFile.EndOfStream
+            Do Until CurrentLine.StartsWith("<NRCS_RECORD ") Or _rxlFile.EndOfStream
                 Try
-                    InChar = _rxlFile.ReadLine
+                    CurrentLine = _rxlFile.ReadLine
 
                 Catch ex As Exception
                     Throw New ApplicationException("Failed to get record: " & ex.Message)
@@ -236,20 +236,20 @@ Public Class RXLArchiveClass
                 ' Adds characters plus newline length per line. For example, a 20-character line
                 ' adds 22. This tracks the byte position only for single-byte characters and
                 ' Environment.NewLine endings.
-                Offset += (InChar.LongCount + Environment.NewLine.Length)
-                If InChar.Contains("<NRCS_RECORD ") Then sb.Append(InChar)
+                Offset += (CurrentLine.LongCount + Environment.NewLine.Length)
+                If CurrentLine.Contains("<NRCS_RECORD ") Then sb.Append(CurrentLine)
             Loop
 
 
-            Do Until InChar.StartsWith("</NRCS_RECORD") Or _rxlFile.EndOfStream
+            Do Until CurrentLine.StartsWith("</NRCS_RECORD") Or _rxlFile.EndOfStream
                 Try
-                    InChar = _rxlFile.ReadLine
+                    CurrentLine = _rxlFile.ReadLine
 
                 Catch ex As Exception
                     Throw New ApplicationException("Failed to get record: " & ex.Message)
                 End Try
-                Offset += (InChar.LongCount + Environment.NewLine.Length)
-                sb.Append(InChar)
+                Offset += (CurrentLine.LongCount + Environment.NewLine.Length)
+                sb.Append(CurrentLine)
 
             Loop
 

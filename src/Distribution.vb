@@ -674,7 +674,7 @@ Reconnect:
 
 
         Dim ArchivePath() As String = Path.Split(".")
-        Dim Cursor As Integer = 0
+        Dim FolderIndex As Integer = 0
         Dim LastFolder As Integer = ArchivePath.Length - 1
         Dim MSG As String = String.Empty
 
@@ -691,7 +691,7 @@ Reconnect:
         End If
 
         For Each folder As String In ArchivePath
-            If Cursor < LastFolder Then
+            If FolderIndex < LastFolder Then
                 Try
                     NewFolder(folder, FolderType.Directory)
                 Catch ex As Exception
@@ -709,7 +709,7 @@ Reconnect:
                 End Try
 
             End If
-            Cursor += 1
+            FolderIndex += 1
         Next
         Return True
 
@@ -843,14 +843,14 @@ Reconnect:
     ''' Appends a marker line with record number and date, then the NSML text, to LostFiles.rxl
     ''' beside the executable.
     ''' </summary>
-    Private Sub SaveLostFile(ByVal rxl As RXLArchiveClass.RXLRecord)
+    Private Sub SaveLostFile(ByVal ArchiveRecord As RXLArchiveClass.RXLRecord)
         Dim path As String = My.Application.Info.DirectoryPath
         Dim f As String = IO.Path.Combine(path, "LostFiles.rxl")
 
-        Dim s As String = vbCrLf & "<RecordNumber=" & rxl.Recordnumber.ToString & " RecordDate=" & rxl.RecordDate & "/>" & vbCrLf & rxl.NSMLRecord
+        Dim s As String = vbCrLf & "<RecordNumber=" & ArchiveRecord.Recordnumber.ToString & " RecordDate=" & ArchiveRecord.RecordDate & "/>" & vbCrLf & ArchiveRecord.NSMLRecord
 
         My.Computer.FileSystem.WriteAllText(f, s & Environment.NewLine, True)
-        Logger.Logit("iNEWS Rejected Record: " & rxl.Recordnumber, False)
+        Logger.Logit("iNEWS Rejected Record: " & ArchiveRecord.Recordnumber, False)
 
     End Sub
     Private Sub iNEWSFTP_ReplyReceived(sender As Object, e As Xceed.Ftp.ReplyReceivedEventArgs) Handles iNEWSFTP.ReplyReceived

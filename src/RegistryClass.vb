@@ -43,21 +43,21 @@ Public Class RegistryClass
     End Sub
 
     Public Shared Function GetReg(ByVal AppName As String, ByVal Section As String, ByVal Key As String, ByVal DefaultSetting As String) As String
-        Dim oBaseParentSubKey As RegistryKey = Nothing
+        Dim oSectionKey As RegistryKey = Nothing
 
         Select Case RootHive
             Case RegistryHive.CurrentUser
                 ' VB literals have no escapes, so each "\\" is two backslash characters. The
                 ' company segment is written out here, so it must be kept equal to COMPANY_NAME.
-                oBaseParentSubKey = Registry.CurrentUser.OpenSubKey("Software\\Galritra\\" + AppName + "\\" + Section, RegistryKeyPermissionCheck.ReadSubTree, RegistryRights.ExecuteKey)
+                oSectionKey = Registry.CurrentUser.OpenSubKey("Software\\Galritra\\" + AppName + "\\" + Section, RegistryKeyPermissionCheck.ReadSubTree, RegistryRights.ExecuteKey)
             Case RegistryHive.LocalMachine
-                oBaseParentSubKey = Registry.LocalMachine.OpenSubKey("Software\\Galritra\\" + AppName + "\\" + Section, RegistryKeyPermissionCheck.ReadSubTree, RegistryRights.ExecuteKey)
+                oSectionKey = Registry.LocalMachine.OpenSubKey("Software\\Galritra\\" + AppName + "\\" + Section, RegistryKeyPermissionCheck.ReadSubTree, RegistryRights.ExecuteKey)
         End Select
 
-        If Not IsNothing(oBaseParentSubKey) Then
+        If Not IsNothing(oSectionKey) Then
             ' If the section exists but the value does not, DefaultSetting comes back.
-            Dim sResult As String = CStr(oBaseParentSubKey.GetValue(Key, DefaultSetting))
-            oBaseParentSubKey.Close()
+            Dim sResult As String = CStr(oSectionKey.GetValue(Key, DefaultSetting))
+            oSectionKey.Close()
             Return sResult
         Else
             Return DefaultSetting
