@@ -192,7 +192,7 @@ Public Class frmArcDist2
                     End Try
                 End If
             Else
-                'Nothing selected...npo files to distribute!
+                'Nothing selected...no files to distribute!
                 MsgBox("Please select one or more files to distribute to the iNEWS System.", MsgBoxStyle.Information, "Nothing Selected")
             End If
             ' This runs on every path, including when nothing was selected.
